@@ -1,9 +1,6 @@
 ' Stand-in for the game's script host program. It loads the script assembly named on the command
 ' line, creates every class in it that inherits GTA.Script and runs them: ticks, timers, about 30
 ' frames a second, and the keys and commands read from standard input (see README.md).
-Imports System.Collections.Concurrent
-Imports System.Globalization
-Imports System.Threading
 
 Namespace GTA
     Public Module Host
@@ -42,11 +39,13 @@ Namespace GTA
         End Sub
 
         ''' <summary>
-        ''' One pass of the host: ticks the scripts that are due and not waiting, fires the timers
-        ''' that are due, draws a frame every 33 ms and takes one line of input, unless a frame asked for
-        ''' is still to be printed.
+        ''' One pass of the host: takes one line of input, unless a frame asked for is still to be
+        ''' printed, then ticks the scripts that are due and not waiting, fires the timers that are
+        ''' due and draws a frame every 33 ms.
         ''' </summary>
         Friend Sub RunOnce()
+            Dim line As String = Nothing
+            If Not FrameWanted AndAlso Clock.ElapsedMilliseconds >= InputPausedUntil AndAlso Lines.TryTake(line) Then Execute(line.Trim())
             For Each script In Scripts
                 If Not script.Waiting AndAlso Clock.ElapsedMilliseconds >= script.NextTick Then script.RaiseTick()
             Next
@@ -58,8 +57,6 @@ Namespace GTA
                 DrawFrame()
             End If
 
-            Dim line As String = Nothing
-            If Not FrameWanted AndAlso Clock.ElapsedMilliseconds >= InputPausedUntil AndAlso Lines.TryTake(line) Then Execute(line.Trim())
             Thread.Sleep(1)
         End Sub
 

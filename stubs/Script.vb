@@ -1,6 +1,5 @@
 ' Stand-in for the script host's scripting types: the Script base class that the host creates and
 ' runs, its timers, key and drawing events, and the textures it loads from the script's assembly.
-Imports System.Reflection
 
 Namespace GTA
     Public MustInherit Class Script
