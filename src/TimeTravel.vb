@@ -739,6 +739,10 @@ Public Class TimeTravel
                     Full = False
                 End If
             End If
+        ElseIf Player.Character.isInVehicle = False And FirstOver80 = True Then
+            ' Leaving the car while the sparks loop plays silences it, as falling below 80 does.
+            FirstOver80 = False
+            My.Computer.Audio.Play(My.Resources.mute, AudioPlayMode.Background)
         End If
     End Sub
 
