@@ -113,11 +113,9 @@ Namespace GTA
 
     Public Class Texture
         Friend ReadOnly Name As String
-        Friend ReadOnly Data() As Byte
 
-        Friend Sub New(name As String, data() As Byte)
+        Friend Sub New(name As String)
             Me.Name = name
-            Me.Data = data
         End Sub
     End Class
 
@@ -129,14 +127,13 @@ Namespace GTA
         End Sub
 
         ''' <summary>
-        ''' Loads the PNG embedded in the script's assembly under this name.
+        ''' The PNG embedded in the script's assembly under this name. Nothing is drawn, so only its
+        ''' presence is checked.
         ''' </summary>
         Public Function GetTexture(name As String) As Texture
             Using stream As IO.Stream = Assembly.GetManifestResourceStream(name)
                 If stream Is Nothing Then Throw New IO.FileNotFoundException("No texture " & name & " in " & Assembly.GetName().Name, name)
-                Dim data(CInt(stream.Length) - 1) As Byte
-                stream.Read(data, 0, data.Length)
-                Return New Texture(name, data)
+                Return New Texture(name)
             End Using
         End Function
     End Class
