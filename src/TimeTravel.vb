@@ -24,7 +24,7 @@ Public Class TimeTravel
     ''' <summary>
     ''' Only OnOff sets or clears this flag. It gates keypad input, drawing and the jump check.
     ''' </summary>
-    Dim a As Boolean = False
+    Dim CircuitsOn As Boolean = False
     Dim DestTime As DateTime
     ''' <summary>
     ''' Next keypad slot, from 1 to 12. Slots 1-2 fill mm1/mm2, 3-4 g1/g2, 5-8 a1 to a4, 9-10 h1/h2
@@ -131,13 +131,13 @@ Public Class TimeTravel
 
     Public Sub OnOff()
         If Player.Character.isInVehicle = True Then
-            If a = True Then
-                a = False
+            If CircuitsOn = True Then
+                CircuitsOn = False
                 TimBlink.Stop()
                 My.Computer.Audio.Play(My.Resources.input_off, AudioPlayMode.Background)
                 Game.DisplayText("Time circuits off")
             Else
-                a = True
+                CircuitsOn = True
                 ' Turning the circuits on restarts entry at the first month digit.
                 Numero = 1
                 TimBlink.Start()
@@ -170,7 +170,7 @@ Public Class TimeTravel
     End Sub
 
     Private Sub TimeTravel_KeyDown(ByVal sender As Object, ByVal e As GTA.KeyEventArgs) Handles Me.KeyDown
-        If a = True And Player.Character.isInVehicle = True Then
+        If CircuitsOn = True And Player.Character.isInVehicle = True Then
             If e.Key = Keys.NumPad0 Then
                 My.Computer.Audio.Play(My.Resources._0, AudioPlayMode.Background)
                 SetValue("0")
@@ -332,7 +332,7 @@ Public Class TimeTravel
     ''' blinking colon and minutes.
     ''' </summary>
     Private Sub TimeTravel_PerFrameDrawing(ByVal sender As Object, ByVal e As GTA.GraphicsEventArgs) Handles Me.PerFrameDrawing
-        If a = True And Player.Character.isInVehicle = True And Display = True Then
+        If CircuitsOn = True And Player.Character.isInVehicle = True And Display = True Then
             e.Graphics.Scaling = FontScaling.ScreenUnits
 
             ' Empty-fuel sprite drawn above the rows while Full is False.
@@ -628,7 +628,7 @@ Public Class TimeTravel
     ''' sparks.
     ''' </summary>
     Private Sub TimeTravel_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Tick
-        If Player.Character.isInVehicle = True And a = True Then
+        If Player.Character.isInVehicle = True And CircuitsOn = True Then
             If CInt(Player.Character.CurrentVehicle.Speed * 2.7) >= 80 And FirstOver80 = False Then
                 FirstOver80 = True
                 ' Playing another sound through My.Computer.Audio stops the current one. That is
